@@ -91,6 +91,16 @@ Friend Class LRMeterControl
 
         Me.BackColor = proxy.BackColor
         Me.ForeColor = proxy.ForeColor
+        ' Crossed onto the bars as in ProxyPropertyChanged. A colour not yet set (empty) leaves the
+        ' designer's bar colours.
+        If Not proxy.BackColor.IsEmpty Then
+            Me.lblLeftMeter.ForeColor = proxy.BackColor
+            Me.lblRightMeter.ForeColor = proxy.BackColor
+        End If
+        If Not proxy.ForeColor.IsEmpty Then
+            Me.lblLeftMeter.BackColor = proxy.ForeColor
+            Me.lblRightMeter.BackColor = proxy.ForeColor
+        End If
         Me.Font = proxy.Font
         Me.BassStream = proxy.BassStream
         Me.RefreshInterval = proxy.RefreshInterval
@@ -166,6 +176,8 @@ Friend Class LRMeterControl
             lblRightMeter.Width = 0
         Else
             Level = Bass.BASS_ChannelGetLevel(BassStreamValue)
+            ' -1 is the error value (the stream is not playing or was freed): show no level.
+            If Level = -1 Then Level = 0
 
             ' Each word ranges from 0 to 32768. For example, 16384 on a 187 px panel gives Int(0.5
             ' * 187) = 93 px.

@@ -79,6 +79,9 @@ Public Class LRMeterTests
             Assert.True(WaitFor(empty))
             proxy.BassStream = stream
             Assert.True(WaitFor(bars))
+            ' A stream not playing gives the level call's error value, -1.
+            proxy.BassStream = Bass.BASS_StreamCreateFile(WriteWav(16384, 8192), 0, 0, BASSFlag.BASS_DEFAULT)
+            Assert.True(WaitFor(empty))
             proxy.MeterEnabled = False
             Assert.False(meter.LRMeterTimer.Enabled)
             Assert.True(empty())

@@ -96,18 +96,18 @@ Public NotInheritable Class Bass
 
     ''' <summary>
     ''' The peak of each channel over the last 20 ms before the playing position, 0 to 32768: left
-    ''' in the low word, right in the high word (mono: the same in both). 0 before play and after
-    ''' the end, -1 for an unknown handle.
+    ''' in the low word, right in the high word (mono: the same in both). -1, the error value, for an
+    ''' unknown handle or a channel that is not playing: before play and after the end.
     ''' </summary>
     Public Shared Function BASS_ChannelGetLevel(ByVal handle As Integer) As Integer
         Dim channel As Channel = Nothing
         SyncLock channels
             If Not channels.TryGetValue(handle, channel) Then Return -1
         End SyncLock
-        If channel.Clock Is Nothing Then Return 0
+        If channel.Clock Is Nothing Then Return -1
         Dim frames = channel.Samples.Length \ channel.Channels
         Dim position = CLng(channel.Clock.Elapsed.TotalSeconds * channel.Frequency)
-        If position >= frames Then Return 0
+        If position >= frames Then Return -1
         Dim left = 0, right = 0
         For frame = Math.Max(0, position - channel.Frequency \ 50) To position
             left = Math.Max(left, Math.Abs(CInt(channel.Samples(frame * channel.Channels))))
