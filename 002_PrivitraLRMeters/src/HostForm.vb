@@ -6,7 +6,7 @@ Friend Class HostForm
 
     Private proxy As PropertyProxy
 
-    Friend Sub SetProxy(ByVal proxy As PropertyProxy)
+    Friend Sub SetProxy(proxy As PropertyProxy)
         Me.proxy = proxy
         LRMeter.SetProxy(proxy)
         AddHandler proxy.PropertyChanged, AddressOf PropertyChanged

@@ -91,16 +91,10 @@ Friend Class LRMeterControl
 
         Me.BackColor = proxy.BackColor
         Me.ForeColor = proxy.ForeColor
-        ' Crossed onto the bars as in ProxyPropertyChanged. A colour not yet set (empty) leaves the
-        ' designer's bar colours.
-        If Not proxy.BackColor.IsEmpty Then
-            Me.lblLeftMeter.ForeColor = proxy.BackColor
-            Me.lblRightMeter.ForeColor = proxy.BackColor
-        End If
-        If Not proxy.ForeColor.IsEmpty Then
-            Me.lblLeftMeter.BackColor = proxy.ForeColor
-            Me.lblRightMeter.BackColor = proxy.ForeColor
-        End If
+        ' ProxyPropertyChanged crosses the colours onto the bars. A colour not yet set (empty) leaves
+        ' the designer's bar colours.
+        If Not proxy.BackColor.IsEmpty Then ProxyPropertyChanged(proxy, New PropertyChangedEventArgs(PropertyProxy.PROPERTY_BACKCOLOR))
+        If Not proxy.ForeColor.IsEmpty Then ProxyPropertyChanged(proxy, New PropertyChangedEventArgs(PropertyProxy.PROPERTY_FORECOLOR))
         Me.Font = proxy.Font
         Me.BassStream = proxy.BassStream
         Me.RefreshInterval = proxy.RefreshInterval

@@ -61,7 +61,8 @@ Public Class LRMeterTests
 
     <Fact>
     Public Sub LevelsBecomeBarWidths()
-        Dim stream = Bass.BASS_StreamCreateFile(WriteWav(16384, 8192), 0, 0, BASSFlag.BASS_DEFAULT)
+        Dim wav = WriteWav(16384, 8192)
+        Dim stream = Bass.BASS_StreamCreateFile(wav, 0, 0, BASSFlag.BASS_DEFAULT)
         Bass.BASS_ChannelPlay(stream, False)
         Using form As New Form()
             Dim meter As New LRMeterControl With {.Size = New Size(200, 40)}
@@ -80,7 +81,7 @@ Public Class LRMeterTests
             proxy.BassStream = stream
             Assert.True(WaitFor(bars))
             ' A stream not playing gives the level call's error value, -1.
-            proxy.BassStream = Bass.BASS_StreamCreateFile(WriteWav(16384, 8192), 0, 0, BASSFlag.BASS_DEFAULT)
+            proxy.BassStream = Bass.BASS_StreamCreateFile(wav, 0, 0, BASSFlag.BASS_DEFAULT)
             Assert.True(WaitFor(empty))
             proxy.MeterEnabled = False
             Assert.False(meter.LRMeterTimer.Enabled)
