@@ -18,8 +18,8 @@ Public Class LRMeter
     <DllImportAttribute("user32", CharSet:=CharSet.Auto, SetLastError:=True)>
     Private Shared Function SetParent(ByVal hWndChild As System.IntPtr, ByVal hWndNewParent As IntPtr) As IntPtr
     End Function
-    Private MarqueeControl As Control = Nothing
-    Private marqueeControlHandle As IntPtr = IntPtr.Zero
+    Private HostedControl As Control = Nothing
+    Private hostedControlHandle As IntPtr = IntPtr.Zero
     Private proxy As New PropertyProxy()
     ''' <summary>
     ''' Blocks the Load thread until the meter thread has created its window and stored its handle.
@@ -159,13 +159,13 @@ Public Class LRMeter
         If IsDesignTime() Then
             Dim lrMeterControl As LRMeterControl = New LRMeterControl()
             lrMeterControl.SetProxy(proxy)
-            MarqueeControl = lrMeterControl
+            HostedControl = lrMeterControl
         Else
             ' A new thread's IsBackground defaults to False, so its message loop keeps the process
             ' alive until the hosted form closes.
             Dim objThread As New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf CreateLRMeter))
             objThread.Start()
-            ' SetControlParent needs MarqueeControl and its handle, which are only valid after
+            ' SetControlParent needs HostedControl and its handle, which are only valid after
             ' CreateLRMeter signals.
             waitEvent.WaitOne()
         End If
@@ -179,10 +179,10 @@ Public Class LRMeter
         lrMeterHostForm.Width = 1
         lrMeterHostForm.Height = 1
         lrMeterHostForm.Show()
-        MarqueeControl = lrMeterHostForm
+        HostedControl = lrMeterHostForm
         ' The handle is read here on its owning thread so SetControlParent never touches the form
         ' from another thread.
-        Me.marqueeControlHandle = Me.MarqueeControl.Handle
+        Me.hostedControlHandle = Me.HostedControl.Handle
         lrMeterHostForm.SetProxy(proxy)
         ' Signalled only after the handle and proxy are set. Signalling earlier would let
         ' SetControlParent read a zero handle.
@@ -192,12 +192,12 @@ Public Class LRMeter
     End Sub
 
     Private Sub SetControlParent()
-        If TypeOf (MarqueeControl) Is Form Then
-            SetParent(Me.marqueeControlHandle, Me.Handle)
+        If TypeOf (HostedControl) Is Form Then
+            SetParent(Me.hostedControlHandle, Me.Handle)
         Else
-            MarqueeControl.Top = 0
-            MarqueeControl.Left = 0
-            Me.Controls.Add(MarqueeControl)
+            HostedControl.Top = 0
+            HostedControl.Left = 0
+            Me.Controls.Add(HostedControl)
         End If
         ' Pushed after parenting so the hosted control resizes to fill this one.
         proxy.Size = Me.Size

@@ -56,7 +56,7 @@ Public Class LRMeterTests
         form.Controls.Add(meter)
         CType(meter, ISupportInitialize).EndInit()
         form.Show()
-        Return GetType(LRMeter).GetField("MarqueeControl", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(meter)
+        Return GetType(LRMeter).GetField("HostedControl", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(meter)
     End Function
 
     <Fact>
