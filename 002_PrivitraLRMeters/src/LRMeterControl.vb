@@ -175,8 +175,8 @@ Friend Class LRMeterControl
 
             ' Each word ranges from 0 to 32768. For example, 16384 on a 187 px panel gives Int(0.5
             ' * 187) = 93 px.
-            lblLeftMeter.Width = [Int](Utils.LowWord32(Level) / 32768 * (panelLeftMeter.Width))
-            lblRightMeter.Width = [Int](Utils.HighWord32(Level) / 32768 * (panelRightMeter.Width))
+            lblLeftMeter.Width = Int(Utils.LowWord32(Level) / 32768 * panelLeftMeter.Width)
+            lblRightMeter.Width = Int(Utils.HighWord32(Level) / 32768 * panelRightMeter.Width)
         End If
 
         ' Repaints at once instead of waiting for a queued paint.
